@@ -59,14 +59,14 @@ Public Class clsUpdate
     ''' </summary>
     Private Shared Function BuildDictionary() As Boolean
         Dim _ret As Boolean = False
+        Dim oClient As New WebClient
+        Dim stream As Stream = Nothing
 
         Try
             dict = New Dictionary(Of String, String)
 
-            Dim oClient As New WebClient
             Dim sr As StreamReader
             Dim parts As String()
-            Dim stream As Stream
 
             Try
                 ' Set the User-Agent Header so Tailspin and other badly behaved providers will let you in
@@ -94,6 +94,10 @@ Public Class clsUpdate
 
         Catch ex As Exception
             clsError.ShowError(ex)
+        Finally
+            ' Closing the stream also releases the reader on it and the connection
+            If stream IsNot Nothing Then stream.Close()
+            oClient.Dispose()
         End Try
 
         Return _ret

@@ -6,16 +6,25 @@ Imports System.IO
 ''' </summary>
 Public Class clsUpdateTests
 
-    Private Shared Sub UseVersionFile(ByVal Content As String)
+    Private Shared Function UseVersionFile(ByVal Content As String) As String
         Dim sPath As String = Path.GetTempFileName()
         File.WriteAllText(sPath, Content)
         Global.PeldeRia.My.MySettings.Default("VersionFile") = New Uri(sPath).AbsoluteUri
-    End Sub
+        Return sPath
+    End Function
 
     <Fact>
     Public Sub NewerVersionIsComparedAsNumbers()
         UseVersionFile("Other 3.0.0" & vbLf & "QuaraTix 1.10.0" & vbLf)
         Assert.Equal("1.10.0", clsUpdate.CheckUpdate("QuaraTix", "1.9.0"))
+    End Sub
+
+    <Fact>
+    Public Sub VersionFileIsReleasedAfterCheck()
+        Dim sPath As String = UseVersionFile("QuaraTix 1.10.0")
+        Assert.Equal("1.10.0", clsUpdate.CheckUpdate("QuaraTix", "1.9.0"))
+        File.WriteAllText(sPath, "QuaraTix 1.11.0")
+        Assert.Equal("1.11.0", clsUpdate.CheckUpdate("QuaraTix", "1.9.0"))
     End Sub
 
     <Theory>
